@@ -4,7 +4,7 @@ Imports System.ComponentModel
 ''' <summary>
 ''' Form Class of Language object.
 ''' </summary>
-''' <remarks>Here you can store the caption, help settings and controls of one form from you application.</remarks>
+''' <remarks>Here you can store the caption, help settings and controls of one form from your application.</remarks>
 <Serializable(), XmlRoot("form"), Description("Form Class of Language object."), DisplayName("Form")> _
 Public Class Form
 
