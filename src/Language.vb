@@ -308,7 +308,6 @@ Public Class Language
         GetControlByName = Nothing
         Try
             If Not vForm Is Nothing AndAlso Not String.IsNullOrEmpty(vControlName) Then
-                GetControlByName = Nothing
                 ' The result comes back through the ByRef argument, not through the return value.
                 Me.FindControlInCollectionByName(vForm.Controls, vControlName, GetControlByName)
             End If
@@ -320,10 +319,9 @@ Public Class Language
     Public Function GetStringByID(ByVal vId As String, ByVal vDefault As String) As String
         GetStringByID = vDefault
         Try
-            Dim msgId As String = vId
             ' IDs are compared trimmed and case-insensitive, and numeric IDs such as 2125 arrive
             ' converted to strings. Without a match, the default is returned.
-            Dim aMessage As Classes.Message = Me.Messages.Find(Function(x) x.ID.Trim.ToUpper = msgId.Trim.ToUpper)
+            Dim aMessage As Classes.Message = Me.Messages.Find(Function(x) x.ID.Trim.ToUpper = vId.Trim.ToUpper)
             If Not aMessage Is Nothing Then Return aMessage.Text
         Catch ex As Exception
             AddError(ex.Message, "Language.GetStringByID")
@@ -516,10 +514,7 @@ Public Class Language
                                         ' TopLevelControl is used because the ToolTip field lives
                                         ' on the form, even when vControl is a child control.
                                         Dim objToolTip As Object = Me.GetControlByName("ToolTip1", vControl.TopLevelControl)
-                                        If Not objToolTip Is Nothing Then
-                                            objToolTip = CType(objToolTip, ToolTip)
-                                            If Not objToolTip Is Nothing Then objToolTip.SetToolTip(originalControl, Me.AddNewLinesForTooltip(ctrl.ToolTip))
-                                        End If
+                                        If Not objToolTip Is Nothing Then CType(objToolTip, ToolTip).SetToolTip(originalControl, Me.AddNewLinesForTooltip(ctrl.ToolTip))
                                     End If
                                 End If
                             Catch ex2 As Exception
