@@ -1,6 +1,7 @@
 ''' <summary>
-''' Tests of the jobs in JOBS.md, through Language as an application calls it, and of the rules
-''' they rest on. Language files are written by the tests for this test assembly.
+''' Tests of what the library does for an application, through Language as the application calls
+''' it, and of the rules it rests on. Language files are written by the tests for this test
+''' assembly.
 ''' </summary>
 Public Class LanguageTests
     Private ReadOnly _AppName As String = IO.Path.GetFileNameWithoutExtension(GetType(LanguageTests).Assembly.Location)
